@@ -229,7 +229,7 @@ Public Class AWSS3
                 Else
                     Dim FilePath As String = FileName
 
-                    Dim fileInfo As New IO.FileInfo(FilePath)
+                    Dim fileInfo As New System.IO.FileInfo(FilePath)
                     ' Only the file's own name goes into the key: "C:\data\a.zip" in folder
                     ' "backups" becomes "backups/a.zip".
                     Dim FullFileName As String = String.Format("{0}/{1}", FolderName, fileInfo.Name)
@@ -416,7 +416,7 @@ GCloseLoop:
         If strStatus = "" Then
             ' Starts the file through the shell, so it opens in whatever program is associated
             ' with its extension.
-            Process.Start(IO.Path.GetTempPath() & FileName)
+            Process.Start(System.IO.Path.GetTempPath() & FileName)
         End If
         Return strMsg
     End Function
@@ -457,7 +457,7 @@ GCloseLoop:
         Dim strMsg As String = ""
         ' GetTempPath ends with a directory separator, so appending FileName gives a full file
         ' path.
-        Dim strTargetPath As String = IO.Path.GetTempPath()
+        Dim strTargetPath As String = System.IO.Path.GetTempPath()
         ' Backslashes become slashes so Windows-style folder paths match the S3 keys.
         FolderName = FolderName.Replace("\", "/")
         Try

@@ -299,12 +299,12 @@ Namespace Scheduler
              (strParts(4) = "*") AndAlso
              (strParts(5) = "*" Or strParts(5) = "?") Then
                     ' Daily requires month "*", day of week "*" or "?", and day of month "?", "*"
-                    ' or a step such as "1/3". Otherwise, a "?" day of week with a month other
-                    ' than "*" is monthly. Everything else is weekly.
+                    ' or a step such as "1/3". Otherwise, a month other than "*" with a "?",
+                    ' "n#w" or "nL" day of week is monthly. Everything else is weekly.
                     Occurance = BS_OccuranceEnum.Daily
 
 
-                ElseIf strParts(5) = "?" And strParts(4) <> "*" Then
+                ElseIf (strParts(5) = "?" Or strParts(5).Contains("#") Or strParts(5).EndsWith("L")) And strParts(4) <> "*" Then
 
                     ''It's a Monthly
                     Occurance = BS_OccuranceEnum.Monthly

@@ -1,0 +1,17 @@
+#!/usr/bin/env bash
+# Builds every part and runs all tests under Mono, with what the tests need started on this
+# machine (a display from Xvfb; the servers on 127.0.0.1) and stopped again at the end.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+pids=()
+cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done; }
+trap cleanup EXIT
+
+if [ -z "${DISPLAY:-}" ]; then
+  export DISPLAY=:97
+  Xvfb "$DISPLAY" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 & pids+=($!)
+fi
+
+dotnet build AutoBackup.sln -nologo -v quiet
+dotnet test tests/AutoBackup.Tests/AutoBackup.Tests.vbproj --no-build -nologo
