@@ -8,10 +8,6 @@ pids=()
 cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done; }
 trap cleanup EXIT
 
-if [ -z "${DISPLAY:-}" ]; then
-  export DISPLAY=:97
-  Xvfb "$DISPLAY" -screen 0 1280x1024x24 -nolisten tcp >/dev/null 2>&1 & pids+=($!)
-fi
-
 dotnet build AutoBackup.sln -nologo -v quiet
-dotnet test tests/AutoBackup.Tests/AutoBackup.Tests.vbproj --no-build -nologo
+# xvfb-run -a gives the tests a display of their own on a free server number.
+xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/AutoBackup.Tests/AutoBackup.Tests.vbproj --no-build -nologo
