@@ -157,7 +157,27 @@ Public Class BackupSyncProcess
     End Sub
 
     Private Sub __BackupToAmazonS3()
+        Try
+            Dim strKeyID As String = __objConfig.Configuration.Tables("AWSSettings").Rows(0).Item("KeyID")
+            Dim strSecret As String = __objConfig.Configuration.Tables("AWSSettings").Rows(0).Item("AWSSecret")
+            Dim strBucketName As String = __objConfig.Configuration.Tables("AWSSettings").Rows(0).Item("BucketName")
+            Dim strEndPoint As String = __objConfig.Configuration.Tables("AWSSettings").Rows(0).Item("EndPoint")
 
+            'Check values
+            If strKeyID.Trim = "" OrElse strSecret.Trim = "" OrElse strBucketName.Trim = "" Then
+                Throw New Exception("Either KeyID, Secret or Bucket Name is missing for Amazon S3 in application settings")
+            End If
+
+            ' The zip goes into a folder named after the task: TaskName/Docs_ddMMyyyyHHmmssfff.zip.
+            Dim objS3 As New BackupLib.AutoBackup.Amazon.AWSS3(strKeyID, strSecret) With {.BucketName = strBucketName, .RequestEndpoint = strEndPoint}
+            Dim strError As String = objS3.AddFilesToFolder(__FileToUpload, strBucketName, __strTaskName)
+            If strError <> "" Then
+                Throw New Exception(strError)
+            End If
+
+        Catch ex As Exception
+            Throw ex
+        End Try
     End Sub
 
     Private Sub __BackupToFTPServer()
