@@ -43,7 +43,7 @@ Public Class BackupSyncProcess
             End If
             If My.Application.CommandLineArgs.Count = 0 Then
                 AppendLog("Not a valid task name", False)
-                End
+                Return
             End If
 
             ' An invalid configuration is only logged here; the task lookup below still runs.
@@ -60,6 +60,7 @@ Public Class BackupSyncProcess
             __objStream.Close()
             __objStream.Dispose()
             __objStream = Nothing
+            Notifier.Dispose()
             End
         End Try
     End Sub
