@@ -369,7 +369,7 @@ Public Class AWSS3
                     Dim request = New Global.Amazon.S3.Model.ListObjectsRequest With {.BucketName = BucketName}
                     Do
                         Dim response = __objClient.ListObjects(request)
-                        For i As Integer = 1 To response.S3Objects.Count - 1
+                        For i As Integer = 0 To response.S3Objects.Count - 1
                             Dim entry = response.S3Objects(i)
                             ' A key matches when removing FolderName & "/" from it leaves exactly
                             ' FileName, for example "backups/a.zip" with FolderName "backups" and
@@ -415,8 +415,13 @@ GCloseLoop:
         Dim strStatus = DownloadFile(BucketName, FolderName, FileName)
         If strStatus = "" Then
             ' Starts the file through the shell, so it opens in whatever program is associated
-            ' with its extension.
-            Process.Start(System.IO.Path.GetTempPath() & FileName)
+            ' with its extension. Mono 6.8's shell start never reaches the desktop's opener for a
+            ' document, so on Unix the file goes to xdg-open directly.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                Process.Start("xdg-open", """" & System.IO.Path.GetTempPath() & FileName & """")
+            Else
+                Process.Start(System.IO.Path.GetTempPath() & FileName)
+            End If
         End If
         Return strMsg
     End Function
@@ -468,7 +473,7 @@ GCloseLoop:
                     Dim request = New Global.Amazon.S3.Model.ListObjectsRequest With {.BucketName = BucketName}
                     Do
                         Dim response = __objClient.ListObjects(request)
-                        For i As Integer = 1 To response.S3Objects.Count - 1
+                        For i As Integer = 0 To response.S3Objects.Count - 1
                             Dim entry = response.S3Objects(i)
                             If Replace(entry.Key, FolderName + "/", "") = FileName Then
                                 Dim objrequest As New Global.Amazon.S3.Model.GetObjectRequest
@@ -518,7 +523,7 @@ GCloseLoop:
                     Dim request = New Global.Amazon.S3.Model.ListObjectsRequest With {.BucketName = BucketName}
                     Do
                         Dim response = __objClient.ListObjects(request)
-                        For i As Integer = 1 To response.S3Objects.Count - 1
+                        For i As Integer = 0 To response.S3Objects.Count - 1
                             Dim entry = response.S3Objects(i)
                             If Replace(entry.Key, FolderName + "/", "") = FileName Then
                                 Dim objrequest As New Global.Amazon.S3.Model.GetObjectRequest
