@@ -9,5 +9,7 @@ cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done; }
 trap cleanup EXIT
 
 dotnet build AutoBackup.sln -nologo -v quiet
+# Licence-server stand-in (issue 5) on 127.0.0.1:8731; it always refuses.
+mono bin/LicenceServer.exe >/dev/null & pids+=($!)
 # xvfb-run -a gives the tests a display of their own on a free server number.
 xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/AutoBackup.Tests/AutoBackup.Tests.vbproj --no-build -nologo
