@@ -228,9 +228,14 @@ Public Class C1FlexGrid
         Return MyBase.IsInputKey(keyData)
     End Function
 
-    ''' <summary>Raises KeyDown first; what the handlers leave unhandled moves or edits.</summary>
+    ''' <summary>
+    ''' Raises KeyDown first (taking the focus back, as Windows does, when a handler's dialog took
+    ''' it); what the handlers leave unhandled moves or edits.
+    ''' </summary>
     Protected Overrides Sub OnKeyDown(e As KeyEventArgs)
+        Dim blnFocused As Boolean = Focused
         MyBase.OnKeyDown(e)
+        If blnFocused AndAlso Not Focused AndAlso __intEditCol < 0 AndAlso Visible Then Focus()
         If e.Handled OrElse __intRow < 1 OrElse __intCol < 0 Then Return
         Select Case e.KeyCode
             Case Keys.Up : If __intRow > 1 Then Row = __intRow - 1
