@@ -11,6 +11,7 @@ Imports ServerCodeBase
 ''' the licence-server stand-in that scripts/test.sh starts on 127.0.0.1:8731 (it always refuses).
 ''' </summary>
 Public Class BackupUtilityTests
+    Implements IDisposable
 
     Private Const LICENCE_URL As String = "http://127.0.0.1:8731/"
     Private Const REFUSAL As String = "Registration refused: this licence server issues no licences."
@@ -126,6 +127,12 @@ Public Class BackupUtilityTests
 
     Private Shared Sub __Key(objControl As Control, keyCode As Keys, ParamArray answers As String())
         __WithDialogs(Sub() __Call(objControl, "OnKeyDown", New KeyEventArgs(keyCode)), answers)
+    End Sub
+
+    ''' <summary>Leaves the shipped settings: nothing registered.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        __UseProgramSettings(Nothing)
+        DefaultConfig()
     End Sub
 
 #End Region
