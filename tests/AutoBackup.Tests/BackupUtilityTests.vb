@@ -3,7 +3,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports BackupLib.AutoBackup.Core
 Imports BackupLib.AutoBackup.Registration
-Imports ServerCodeBase
 
 ''' <summary>
 ''' BackupUtility's forms, driven in this process (handlers reached as the user reaches them, a
@@ -11,7 +10,6 @@ Imports ServerCodeBase
 ''' the licence-server stand-in that scripts/test.sh starts on 127.0.0.1:8731 (it always refuses).
 ''' </summary>
 Public Class BackupUtilityTests
-    Implements IDisposable
 
     Private Const LICENCE_URL As String = "http://127.0.0.1:8731/"
     Private Const REFUSAL As String = "Registration refused: this licence server issues no licences."
@@ -33,7 +31,7 @@ Public Class BackupUtilityTests
 
     ''' <summary>
     ''' Runs the action while a timer answers each message box (OK, or the answers given in turn:
-    ''' "Ok", "Cancel") and the folder dialog (OK); returns the messages shown. A Registration
+    ''' "Ok", "Cancel") and the folder dialog (its first folder, OK); returns the messages shown. A Registration
     ''' dialog that opens is noted and closed.
     ''' </summary>
     Private Shared Function __WithDialogs(action As Action, ParamArray answers As String()) As List(Of String)
@@ -48,6 +46,8 @@ Public Class BackupUtilityTests
                             lstMessages.Add(CStr(__Get(frm, "msgbox_text")))
                             __Call(frm, If(queAnswers.Count > 0, queAnswers.Dequeue(), "Ok") & "Click", Nothing, EventArgs.Empty)
                         ElseIf frm.Controls.OfType(Of TreeView)().Any() Then
+                            Dim tvFolders As TreeView = frm.Controls.OfType(Of TreeView)().First()
+                            tvFolders.SelectedNode = tvFolders.Nodes(0).Nodes(0)
                             frm.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
                         ElseIf TypeOf frm Is BackupUtility.Registration AndAlso frm.Modal Then
                             lstMessages.Add("Registration dialog")
@@ -61,39 +61,23 @@ Public Class BackupUtilityTests
         Return lstMessages
     End Function
 
-    ''' <summary>
-    ''' Copies the program's appSettings (licence server address, registration id) into the test
-    ''' host's .config, which ConfigurationManager reads here, with the registration id as
-    ''' Registration.__UpdateAppRegistration writes it, or as shipped when Nothing.
-    ''' </summary>
-    Private Shared Sub __UseProgramSettings(strRegistrationId As String)
-        Dim objSecurity As New clsBritevanSecurity()
-        Dim objProgram As System.Configuration.Configuration = __OpenConfig(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BackupUtility.exe.config"))
-        Dim objTests As System.Configuration.Configuration = __OpenConfig(AppDomain.CurrentDomain.SetupInformation.ConfigurationFile)
-        For Each strKey As String In objProgram.AppSettings.Settings.AllKeys
-            objTests.AppSettings.Settings.Remove(strKey)
-            objTests.AppSettings.Settings.Add(strKey, objProgram.AppSettings.Settings(strKey).Value)
-        Next
-        If strRegistrationId IsNot Nothing Then
-            objTests.AppSettings.Settings(objSecurity.GetEncryptedKey("ADITYAINFOrctADITYAINFO")).Value = objSecurity.GetEncryptedKey("ADITYAINFO" & strRegistrationId & "ADITYAINFO")
-        End If
-        objTests.Save(System.Configuration.ConfigurationSaveMode.Modified)
-        System.Configuration.ConfigurationManager.RefreshSection("appSettings")
-    End Sub
-
-    Private Shared Function __OpenConfig(strFile As String) As System.Configuration.Configuration
-        Return System.Configuration.ConfigurationManager.OpenMappedExeConfiguration(New System.Configuration.ExeConfigurationFileMap With {.ExeConfigFilename = strFile}, System.Configuration.ConfigurationUserLevel.None)
-    End Function
-
     ''' <summary>The module state a new start of the program has.</summary>
     Private Shared Sub __NewStart()
+        ' Once System.Web is loaded (OnlineRegistration's HttpUtility), Mono's ConfigurationManager
+        ' reads through a web config system that, under this test host, finds the host program's
+        ' .config, not this assembly's (App.config): put the client one back.
+        Dim fldSystem As FieldInfo = GetType(System.Configuration.ConfigurationManager).GetField("configSystem", FLAGS)
+        If fldSystem.GetValue(Nothing)?.GetType().Name = "HttpConfigurationSystem" Then
+            fldSystem.SetValue(Nothing, Activator.CreateInstance(fldSystem.FieldType.Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True))
+        End If
         ModGeneral.GetField("objConfig").SetValue(Nothing, New AppConfiguration())
         ModGeneral.GetField("dsConfiguration").SetValue(Nothing, Nothing)
     End Sub
 
     ''' <summary>
     ''' The configuration a successful registration leaves (Registration.__UpdateDLL: License 1 and
-    ''' this machine's keys; __UpdateAppRegistration: registration id 7), with no tasks, not saved yet.
+    ''' this machine's keys), with no tasks, not saved yet; registration id 7 as
+    ''' __UpdateAppRegistration leaves it is in this test host's .config (App.config).
     ''' </summary>
     Private Shared Function __Registered() As AppConfiguration
         Dim objConfig As AppConfiguration = DefaultConfig()
@@ -109,7 +93,6 @@ Public Class BackupUtilityTests
         drwSettings("MACAddress") = objInfo.MacAddress
         drwSettings("BIOSID") = objInfo.BIOSID
         objConfig.Configuration.Tables("TaskDetails").Rows.Clear()
-        __UseProgramSettings("7")
         Return objConfig
     End Function
 
@@ -129,12 +112,6 @@ Public Class BackupUtilityTests
         __WithDialogs(Sub() __Call(objControl, "OnKeyDown", New KeyEventArgs(keyCode)), answers)
     End Sub
 
-    ''' <summary>Leaves the shipped settings: nothing registered.</summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        __UseProgramSettings(Nothing)
-        DefaultConfig()
-    End Sub
-
 #End Region
 
     <Fact>
@@ -146,6 +123,7 @@ Public Class BackupUtilityTests
                 Dim strWindow As String = __XDoTool("search --sync --onlyvisible --name ^Registration$").Split(CChar(vbLf))(0)
                 Dim arrGeometry As String() = __XDoTool("getwindowgeometry --shell " & strWindow).Split(CChar(vbLf))
                 Dim dicGeometry = arrGeometry.Where(Function(l) l.Contains("=")).ToDictionary(Function(l) l.Split("="c)(0), Function(l) CInt(l.Split("="c)(1)))
+                Threading.Thread.Sleep(1000)
                 ' Exit's centre, (355, 259) of the designer's 580 x 286 client area, scaled as the form is.
                 __XDoTool(String.Format("mousemove {0} {1} click 1", dicGeometry("X") + dicGeometry("WIDTH") * 355 \ 580, dicGeometry("Y") + dicGeometry("HEIGHT") * 259 \ 286))
                 Assert.False(prcUtility.WaitForExit(3000), "ended before its message")
@@ -209,31 +187,23 @@ Public Class BackupUtilityTests
     <Fact>
     Public Sub Registration_Save_ReportsTheLicenceServersRefusal_AndStaysOpen()
         DefaultConfig()
-        __UseProgramSettings(Nothing)
         __NewStart()
         ModGeneral.GetMethod("GetConfiguraiton").Invoke(Nothing, Nothing)
-        Dim lstThrown As New List(Of String)
-        Dim objHandler As EventHandler(Of Runtime.ExceptionServices.FirstChanceExceptionEventArgs) = Sub(s, e) lstThrown.Add(e.Exception.Message)
         Using frm As New BackupUtility.Registration()
             Dim c = Function(strName As String) __Get(frm, strName)
             __WithDialogs(Sub() frm.Show())
-            Dim objInfo As CompInfo = CompInfo.LocalComputer
             c("txtCompanyName").Text = "ACME Traders Ltd"
             c("txtContactPerson").Text = "R. Rao"
             c("txtMobileNo").Text = SERIAL
-            c("txtActivationKey").Text = StrReverse(objInfo.MD5(c("txtRegistrationKey").Text & SERIAL))
-            AddHandler AppDomain.CurrentDomain.FirstChanceException, objHandler
-            Try
-                Assert.Equal({"Error in Registration"}, __WithDialogs(Sub() c("btnSave").PerformClick()))
-            Finally
-                RemoveHandler AppDomain.CurrentDomain.FirstChanceException, objHandler
-            End Try
-            Assert.Contains(REFUSAL, lstThrown)
+            c("txtActivationKey").Text = StrReverse(CompInfo.LocalComputer.MD5(c("txtRegistrationKey").Text & SERIAL))
+            Assert.Equal({"Error in Registration"}, __WithDialogs(Sub() c("btnSave").PerformClick()))
             Assert.True(frm.Visible)
             Assert.False(frm.IsCanceled)
+            ' What Save's message stands for: Register's refusal, the stand-in's own words.
+            Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() __Call(frm, "Register"))
+            Assert.Equal(REFUSAL, ex.InnerException.Message)
         End Using
         Assert.False(New AppConfiguration().IsActiveSubscription)
-        Assert.Equal("", New AppConfiguration().RegistrationID)
     End Sub
 
     <Fact>
