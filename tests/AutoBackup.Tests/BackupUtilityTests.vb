@@ -31,8 +31,8 @@ Public Class BackupUtilityTests
 
     ''' <summary>
     ''' Runs the action while a timer answers each message box (OK, or the answers given in turn:
-    ''' "Ok", "Cancel") and the folder dialog (its first folder, OK); returns the messages shown. A Registration
-    ''' dialog that opens is noted and closed.
+    ''' "Ok", "Cancel") and the folder dialog (its first folder, OK); returns the messages shown.
+    ''' A Registration dialog that opens is noted and closed.
     ''' </summary>
     Private Shared Function __WithDialogs(action As Action, ParamArray answers As String()) As List(Of String)
         Dim lstMessages As New List(Of String)
