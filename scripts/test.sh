@@ -9,6 +9,8 @@ cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done; }
 trap cleanup EXIT
 
 dotnet build AutoBackup.sln -nologo -v quiet
+# Licence-server stand-in (issue 5) on 127.0.0.1:8731; it always refuses.
+mono bin/LicenceServer.exe >/dev/null & pids+=($!)
 # BackupSync's servers (issue 4): an FTP server from Debian's pyftpdlib on 2121 (user backup,
 # password backup) and the Google Drive stand-in on 8732, each on a folder the tests look into.
 export AUTOBACKUP_FTP_ROOT=$(mktemp -d) AUTOBACKUP_DRIVE_STORE=$(mktemp -d)
