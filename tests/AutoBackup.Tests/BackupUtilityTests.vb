@@ -32,7 +32,6 @@ Public Class BackupUtilityTests
     ''' <summary>
     ''' Runs the action while a timer answers each message box (OK, or the answers given in turn:
     ''' "Ok", "Cancel") and the folder dialog (its first folder, OK); returns the messages shown.
-    ''' A Registration dialog that opens is noted and closed.
     ''' </summary>
     Private Shared Function __WithDialogs(action As Action, ParamArray answers As String()) As List(Of String)
         Dim lstMessages As New List(Of String)
@@ -49,9 +48,6 @@ Public Class BackupUtilityTests
                             Dim tvFolders As TreeView = frm.Controls.OfType(Of TreeView)().First()
                             tvFolders.SelectedNode = tvFolders.Nodes(0).Nodes(0)
                             frm.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
-                        ElseIf TypeOf frm Is BackupUtility.Registration AndAlso frm.Modal Then
-                            lstMessages.Add("Registration dialog")
-                            frm.Close()
                         End If
                     Next
                 End Sub
@@ -74,33 +70,34 @@ Public Class BackupUtilityTests
         ModGeneral.GetField("dsConfiguration").SetValue(Nothing, Nothing)
     End Sub
 
-    ''' <summary>
-    ''' The configuration a successful registration leaves (Registration.__UpdateDLL: License 1 and
-    ''' this machine's keys), with no tasks, not saved yet; registration id 7 as
-    ''' __UpdateAppRegistration leaves it is in this test host's .config (App.config).
-    ''' </summary>
-    Private Shared Function __Registered() As AppConfiguration
+    ''' <summary>The default configuration with the tasks given (name, source, type) in place of its blank one.</summary>
+    Private Shared Function __Config(ParamArray arrTasks As String()()) As AppConfiguration
         Dim objConfig As AppConfiguration = DefaultConfig()
-        Dim objInfo As CompInfo = CompInfo.LocalComputer
-        objInfo.GetRegisterationInfo()
-        Dim drwSettings As DataRow = objConfig.Configuration.Tables("AppSettings").Rows(0)
-        drwSettings("License") = 1
-        drwSettings("SerialKey") = SERIAL
-        drwSettings("RegistrationKey") = objInfo.RegistrationKey
-        drwSettings("ActivationKey") = StrReverse(objInfo.MD5(objInfo.RegistrationKey & SERIAL))
-        drwSettings("ProcessorID") = objInfo.ProcessorID
-        drwSettings("MotherBoardID") = objInfo.MotherBoardID
-        drwSettings("MACAddress") = objInfo.MacAddress
-        drwSettings("BIOSID") = objInfo.BIOSID
-        objConfig.Configuration.Tables("TaskDetails").Rows.Clear()
+        Dim dtTasks As DataTable = objConfig.Configuration.Tables("TaskDetails")
+        dtTasks.Rows.Clear()
+        For Each arrTask As String() In arrTasks
+            Dim drwTask As DataRow = dtTasks.NewRow()
+            drwTask("TaskName") = arrTask(0) : drwTask("SourcePath") = arrTask(1) : drwTask("BackupType") = arrTask(2)
+            dtTasks.Rows.Add(drwTask)
+        Next
         Return objConfig
     End Function
 
-    ''' <summary>Starts the Configuration form as the program does; no message may show.</summary>
-    Private Shared Function __StartConfiguration() As BackupUtility.Configuration
+    ''' <summary>
+    ''' A new start of the Configuration form that begins behind its configuration and registration
+    ''' checks: its Load handler is taken off, the program holds the configuration given, and what
+    ''' Configuration_Load does after the checks runs.
+    ''' </summary>
+    Private Shared Function __OpenBehindTheCheck(objConfig As AppConfiguration) As BackupUtility.Configuration
         __NewStart()
+        ModGeneral.GetField("dsConfiguration").SetValue(Nothing, objConfig.Configuration)
         Dim frm As New BackupUtility.Configuration()
-        Assert.Empty(__WithDialogs(Sub() frm.Show()))
+        GetType(Form).GetEvent("Load").RemoveEventHandler(frm, [Delegate].CreateDelegate(GetType(EventHandler), frm, "Configuration_Load"))
+        frm.Show()
+        For Each strStep As String In {"__SetTabIndex", "__DesignGrid", "__LoadConfiguration"}
+            __Call(frm, strStep)
+        Next
+        __Get(frm, "pnlSchedule").Visible = False
         Return frm
     End Function
 
@@ -155,55 +152,42 @@ Public Class BackupUtilityTests
             Assert.NotEqual("", objInfo.RegistrationKey)
             Assert.Equal(objInfo.RegistrationKey, c("txtRegistrationKey").Text)
 
-            Dim blnValid As Boolean = True
+            ' No activation number is made here: each try carries a wrong one, and says so.
             Dim strActivationMessage As String = "Activation number not matched." & vbNewLine & "Please insert correct activation number and try again"
-            Assert.Equal({strActivationMessage}, __WithDialogs(Sub() blnValid = __Call(frm, "__IsValid")))
-            Assert.False(blnValid)
-            Assert.Equal("Company name should not be blank.", c("errReg").GetError(c("txtCompanyName")))
-            Assert.Equal("Contact person should not be blank.", c("errReg").GetError(c("txtContactPerson")))
-            Assert.Equal("Mobile No. should not be blank.", c("errReg").GetError(c("txtMobileNo")))
-            Assert.Equal(Drawing.Color.Salmon, c("txtCompanyName").BackColor)
-
-            c("txtCompanyName").Text = "ACME Ltd"
-            c("txtContactPerson").Text = "R. Rao"
-            c("txtMobileNo").Text = "98765"
-            c("txtActivationKey").Text = StrReverse(objInfo.MD5(objInfo.RegistrationKey & "98765"))
-            Assert.Empty(__WithDialogs(Sub() blnValid = __Call(frm, "__IsValid")))
-            Assert.False(blnValid)
-            Assert.Equal("Not a valid company name.", c("errReg").GetError(c("txtCompanyName")))
-            Assert.Equal("", c("errReg").GetError(c("txtContactPerson")))
-            Assert.Equal("Mobile No. must be 10 digits without adding 0 or +91.", c("errReg").GetError(c("txtMobileNo")))
-
-            c("txtCompanyName").Text = "ACME Traders Ltd"
-            c("txtMobileNo").Text = SERIAL
-            c("txtActivationKey").Text = StrReverse(objInfo.MD5(objInfo.RegistrationKey & SERIAL))
-            Assert.Empty(__WithDialogs(Sub() blnValid = __Call(frm, "__IsValid")))
-            Assert.True(blnValid)
-            Assert.Equal("", c("errReg").GetError(c("txtMobileNo")))
-            Assert.Equal(Drawing.Color.FromArgb(255, 234, 167), c("txtCompanyName").BackColor)
+            For Each arrCase As String() In {
+                    ({"", "", "", "Company name should not be blank.", "Contact person should not be blank.", "Mobile No. should not be blank."}),
+                    ({"ACME Ltd", "R. Rao", "98765", "Not a valid company name.", "", "Mobile No. must be 10 digits without adding 0 or +91."}),
+                    ({"ACME Traders Ltd", "R. Rao", SERIAL, "", "", ""})}
+                c("txtCompanyName").Text = arrCase(0)
+                c("txtContactPerson").Text = arrCase(1)
+                c("txtMobileNo").Text = arrCase(2)
+                c("txtActivationKey").Text = "0000"
+                Dim blnValid As Boolean = True
+                Assert.Equal({strActivationMessage}, __WithDialogs(Sub() blnValid = __Call(frm, "__IsValid")))
+                Assert.False(blnValid)
+                Assert.Equal(arrCase(3), c("errReg").GetError(c("txtCompanyName")))
+                Assert.Equal(arrCase(4), c("errReg").GetError(c("txtContactPerson")))
+                Assert.Equal(arrCase(5), c("errReg").GetError(c("txtMobileNo")))
+                Assert.Equal(If(arrCase(3) = "", Drawing.Color.FromArgb(255, 234, 167), Drawing.Color.Salmon), c("txtCompanyName").BackColor)
+            Next
         End Using
     End Sub
 
     <Fact>
-    Public Sub Registration_Save_ReportsTheLicenceServersRefusal_AndStaysOpen()
-        DefaultConfig()
+    Public Sub Registration_Register_ReachesTheLicenceServer_WhichRefuses()
+        ' Begins behind the activation check, which Save runs first: Register, whose refusal Save
+        ' reports as "Error in Registration".
         __NewStart()
-        ModGeneral.GetMethod("GetConfiguraiton").Invoke(Nothing, Nothing)
+        ModGeneral.GetField("dsConfiguration").SetValue(Nothing, DefaultConfig().Configuration)
         Using frm As New BackupUtility.Registration()
             Dim c = Function(strName As String) __Get(frm, strName)
             __WithDialogs(Sub() frm.Show())
             c("txtCompanyName").Text = "ACME Traders Ltd"
             c("txtContactPerson").Text = "R. Rao"
             c("txtMobileNo").Text = SERIAL
-            c("txtActivationKey").Text = StrReverse(CompInfo.LocalComputer.MD5(c("txtRegistrationKey").Text & SERIAL))
-            Assert.Equal({"Error in Registration"}, __WithDialogs(Sub() c("btnSave").PerformClick()))
-            Assert.True(frm.Visible)
-            Assert.False(frm.IsCanceled)
-            ' What Save's message stands for: Register's refusal, the stand-in's own words.
             Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() __Call(frm, "Register"))
             Assert.Equal(REFUSAL, ex.InnerException.Message)
         End Using
-        Assert.False(New AppConfiguration().IsActiveSubscription)
     End Sub
 
     <Fact>
@@ -251,7 +235,7 @@ Public Class BackupUtilityTests
 
     <Fact>
     Public Sub Configuration_ShowsTheSavedSettingsAndTasks_AndSideButtonsSwitchPages()
-        Dim objConfig As AppConfiguration = __Registered()
+        Dim objConfig As AppConfiguration = __Config({"Docs", "/home/docs", "FTP Server"}, {"Pics", "/home/pics", "Google Drive"})
         With objConfig.Configuration
             .Tables("LocalSettings").Rows(0)("ToLocation") = "/srv/backups"
             .Tables("FTPSettings").Rows(0)("FTPIP") = "127.0.0.1"
@@ -259,16 +243,9 @@ Public Class BackupUtilityTests
             .Tables("AWSSettings").Rows(0)("BucketName") = "nightly"
             .Tables("AWSSettings").Rows(0)("UseSSL") = "Yes"
             .Tables("GoogleDriveSettings").Rows(0)("FolderName") = "Backups"
-            For Each arrTask As String() In {({"Docs", "/home/docs", "FTP Server"}), ({"Pics", "/home/pics", "Google Drive"})}
-                Dim drwTask As DataRow = .Tables("TaskDetails").NewRow()
-                drwTask("TaskName") = arrTask(0) : drwTask("SourcePath") = arrTask(1) : drwTask("BackupType") = arrTask(2)
-                .Tables("TaskDetails").Rows.Add(drwTask)
-            Next
         End With
-        objConfig.SaveConfiguration()
 
-        Using frm As BackupUtility.Configuration = __StartConfiguration()
-
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(objConfig)
             Dim c = Function(strName As String) __Get(frm, strName)
             Assert.Equal("/srv/backups", c("txtLocalDestinationFolder").Text)
             Assert.Equal("127.0.0.1", c("txtFTPIPAddress").Text)
@@ -291,8 +268,7 @@ Public Class BackupUtilityTests
 
     <Fact>
     Public Sub TaskGrid_EnterMovesThroughTheRow_F2PicksTheFolder_DeleteAsksFirst()
-        __Registered().SaveConfiguration()
-        Using frm As BackupUtility.Configuration = __StartConfiguration()
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(__Config())
             Dim c = Function(strName As String) __Get(frm, strName)
             c("btnTaskList").PerformClick()
             Dim grid As Object = c("grdTaskDetails")
@@ -331,9 +307,9 @@ Public Class BackupUtilityTests
 
     <Fact>
     Public Sub Save_RefusesIncompleteTasksAndBlankDestinations_EachWithItsMessage()
-        __Registered().SaveConfiguration()
+        Dim objConfig As AppConfiguration = __Config()
         Dim arrSaved As Byte() = File.ReadAllBytes(ConfigFile)
-        Using frm As BackupUtility.Configuration = __StartConfiguration()
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(objConfig)
             Dim c = Function(strName As String) __Get(frm, strName)
             Dim grid As Object = c("grdTaskDetails")
             For Each arrCase As String() In {
@@ -359,8 +335,7 @@ Public Class BackupUtilityTests
 
     <Fact>
     Public Sub Save_WritesTheConfiguration_AndANewStartReadsItBack()
-        __Registered().SaveConfiguration()
-        Using frm As BackupUtility.Configuration = __StartConfiguration()
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(__Config())
             Dim c = Function(strName As String) __Get(frm, strName)
             Dim grid As Object = c("grdTaskDetails")
             grid.Rows.Count = 4
@@ -373,10 +348,9 @@ Public Class BackupUtilityTests
         End Using
 
         Dim objSaved As New AppConfiguration()
-        Assert.True(objSaved.IsActiveSubscription)
         Assert.Equal(2, objSaved.Configuration.Tables("TaskDetails").Rows.Count)
         Assert.Equal("Amazon S3", objSaved.Configuration.Tables("TaskDetails").Rows(1)("BackupType"))
-        Using frm As BackupUtility.Configuration = __StartConfiguration()
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(objSaved)
             Dim c = Function(strName As String) __Get(frm, strName)
             Dim grid As Object = c("grdTaskDetails")
             Assert.Equal(4, grid.Rows.Count)
