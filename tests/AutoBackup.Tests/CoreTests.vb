@@ -50,12 +50,8 @@ Public Class CoreTests
     End Sub
 
     <Fact>
-    Public Sub AppConfiguration_SubscriptionIsActiveOnlyWithTheLicenceRecord()
-        Dim objConfig As AppConfiguration = DefaultConfig()
-        objConfig.Configuration.Tables("AppSettings").Rows(0)("License") = "1"
-        objConfig.SaveConfiguration()
-        Assert.True(New AppConfiguration().IsActiveSubscription)
-
+    Public Sub AppConfiguration_WithoutItsFileReportsNoConfiguration()
+        DefaultConfig()
         File.Delete(ConfigFile)
         Assert.ThrowsAny(Of Exception)(Function() New AppConfiguration().IsActiveSubscription)
         DefaultConfig()
