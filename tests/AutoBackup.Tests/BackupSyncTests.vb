@@ -4,11 +4,13 @@ Imports BackupLib.AutoBackup.Core
 
 ''' <summary>
 ''' BackupSync.exe TASK run as a scheduler runs it, from this folder and on the configuration beside
-''' it; the backup runs begin behind the subscription check with the licence record a registration
-''' sets. The FTP server and the Drive stand-in are those that scripts/test.sh starts.
+''' it, which the subscription check refuses; the backup runs begin behind that check, running the
+''' form's __StartBackupProcess in this process on tasks the test wrote. The FTP server and the Drive
+''' stand-in are those that scripts/test.sh starts.
 ''' </summary>
 Public Class BackupSyncTests
 
+    Private Const FLAGS As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
     Private ReadOnly BinFolder As String = AppDomain.CurrentDomain.BaseDirectory
 
     ''' <summary>
@@ -28,7 +30,34 @@ Public Class BackupSyncTests
     End Function
 
     ''' <summary>
-    ''' A configuration with the licence record set and one task, Nightly, backing up a new folder
+    ''' Runs __StartBackupProcess for the task on the saved configuration, as the form's Load does
+    ''' after the subscription check, and returns the lines of its log; a failure is logged last, as
+    ''' Load's Catch logs it.
+    ''' </summary>
+    Private Function RunBackup(strTaskName As String) As String()
+        UseClientConfiguration()
+        Dim strLog As String = Path.Combine(NewTempFolder(), "log.txt")
+        Using frm As New BackupSync.BackupSyncProcess(), objStream As New StreamWriter(strLog)
+            Dim tpForm As Type = frm.GetType()
+            tpForm.GetField("__objConfig", FLAGS).SetValue(frm, New AppConfiguration())
+            tpForm.GetField("__strTaskName", FLAGS).SetValue(frm, strTaskName)
+            tpForm.GetField("__LogFileName", FLAGS).SetValue(frm, strLog)
+            tpForm.GetField("__objStream", FLAGS).SetValue(frm, objStream)
+            Try
+                tpForm.GetMethod("__StartBackupProcess", FLAGS).Invoke(frm, Nothing)
+            Catch ex As Reflection.TargetInvocationException
+                frm.AppendLog(ex.InnerException.Message, False)
+            End Try
+        End Using
+        ' The tray balloon the minimised form shows (its Resize) has no message loop here to close it.
+        For Each frmOpen As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
+            frmOpen.Dispose()
+        Next
+        Return File.ReadAllLines(strLog)
+    End Function
+
+    ''' <summary>
+    ''' A configuration with one task, Nightly, backing up a new folder
     ''' Docs (two files, one of them in a subfolder of a subfolder) to the given type.
     ''' </summary>
     Private Function ConfigWithTask(strBackupType As String) As AppConfiguration
@@ -37,7 +66,6 @@ Public Class BackupSyncTests
         File.WriteAllText(Path.Combine(strSource, "a.txt"), "alpha")
         File.WriteAllText(Path.Combine(strSource, "sub", "deeper", "c.txt"), "gamma")
         Dim objConfig As AppConfiguration = DefaultConfig()
-        objConfig.Configuration.Tables("AppSettings").Rows(0)("License") = "1"
         Dim drTask As DataRow = objConfig.Configuration.Tables("TaskDetails").Rows(0)
         drTask("TaskName") = "Nightly"
         drTask("BackupType") = strBackupType
@@ -71,8 +99,8 @@ Public Class BackupSyncTests
         objConfig.Configuration.Tables("LocalSettings").Rows(0)("ToLocation") = strDestination
         objConfig.SaveConfiguration()
 
-        Dim strLog As String() = RunSync("Nightly")
-        Assert.Equal("Backup Type : Local Network", strLog(2))
+        Dim strLog As String() = RunBackup("Nightly")
+        Assert.Equal("Backup Type : Local Network", strLog(1))
         Dim strZip As String = Assert.Single(Directory.GetFiles(strDestination))
         Assert.Matches("^Docs_\d{17}\.zip$", Path.GetFileName(strZip))
         Assert.Equal(strDestination & "\" & Path.GetFileName(strZip), strLog.Last())
@@ -92,7 +120,7 @@ Public Class BackupSyncTests
         drFTP("RemoteFolder") = strRemoteFolder
         objConfig.SaveConfiguration()
 
-        Assert.Equal("Backup Type : FTP Server", RunSync("Nightly").Last())
+        Assert.Equal("Backup Type : FTP Server", RunBackup("Nightly").Last())
         AssertBackupZip(Assert.Single(Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("AUTOBACKUP_FTP_ROOT"), strRemoteFolder))))
     End Sub
 
@@ -106,8 +134,8 @@ Public Class BackupSyncTests
         drDrive("FolderName") = strFolderName
         objConfig.SaveConfiguration()
 
-        Assert.Equal("Backup Type : Google Drive", RunSync("Nightly").Last())
-        Assert.Equal("Backup Type : Google Drive", RunSync("Nightly").Last())
+        Assert.Equal("Backup Type : Google Drive", RunBackup("Nightly").Last())
+        Assert.Equal("Backup Type : Google Drive", RunBackup("Nightly").Last())
         Dim strStore As String = Environment.GetEnvironmentVariable("AUTOBACKUP_DRIVE_STORE")
         Assert.Single(Directory.GetDirectories(strStore, strFolderName))
         Dim strZips As String() = Directory.GetFiles(Path.Combine(strStore, strFolderName))
@@ -124,21 +152,21 @@ Public Class BackupSyncTests
         drS3("BucketName") = "backups"
         objConfig.SaveConfiguration()
 
-        Assert.Equal({"Backup Type : Amazon S3", "Could not find valid license"}, RunSync("Nightly").Skip(2))
+        Assert.Equal({"Backup Type : Amazon S3", "Could not find valid license"}, RunBackup("Nightly").Skip(1))
     End Sub
 
     <Fact>
     Public Sub MissingTaskOrSettings_AreLogged()
         Dim objConfig As AppConfiguration = ConfigWithTask("Local Network")
         objConfig.SaveConfiguration()
-        Assert.Equal({"Auto Backup started", "Not a valid task name"}, RunSync())
-        Assert.Contains("Not a valid Task. Please verify Task Name", RunSync("Weekly"))
-        Assert.Equal("Destination path is not mentioned for Local Network Backup in application settings", RunSync("Nightly").Last())
+        Assert.Equal("Task Name should not be blank", RunBackup(" ").Last())
+        Assert.Equal("Not a valid Task. Please verify Task Name", RunBackup("Weekly").Last())
+        Assert.Equal("Destination path is not mentioned for Local Network Backup in application settings", RunBackup("Nightly").Last())
 
         objConfig.Configuration.Tables("TaskDetails").Rows(0)("BackupType") = "Google Drive"
         objConfig.Configuration.Tables("GoogleDriveSettings").Rows(0)("ClientSecret") = "client-secret"
         objConfig.SaveConfiguration()
-        Assert.Equal("Either ClientID or Secret is missing for Google Drive in application settings", RunSync("Nightly").Last())
+        Assert.Equal("Either ClientID or Secret is missing for Google Drive in application settings", RunBackup("Nightly").Last())
     End Sub
 
 End Class

@@ -63,13 +63,7 @@ Public Class BackupUtilityTests
 
     ''' <summary>The module state a new start of the program has.</summary>
     Private Shared Sub __NewStart()
-        ' Once System.Web is loaded (OnlineRegistration's HttpUtility), Mono's ConfigurationManager
-        ' reads through a web config system that, under this test host, finds the host program's
-        ' .config, not this assembly's (App.config): put the client one back.
-        Dim fldSystem As FieldInfo = GetType(System.Configuration.ConfigurationManager).GetField("configSystem", FLAGS)
-        If fldSystem.GetValue(Nothing)?.GetType().Name = "HttpConfigurationSystem" Then
-            fldSystem.SetValue(Nothing, Activator.CreateInstance(fldSystem.FieldType.Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True))
-        End If
+        UseClientConfiguration()
         ModGeneral.GetField("objConfig").SetValue(Nothing, New AppConfiguration())
         ModGeneral.GetField("dsConfiguration").SetValue(Nothing, Nothing)
     End Sub

@@ -20,6 +20,18 @@ Public Module TestSupport
         Return New AppConfiguration()
     End Function
 
+    ''' <summary>
+    ''' Once System.Web is loaded (OnlineRegistration's HttpUtility), Mono's ConfigurationManager
+    ''' reads through a web config system that, under this test host, finds the host program's
+    ''' .config, not this assembly's (App.config): puts the client one back.
+    ''' </summary>
+    Public Sub UseClientConfiguration()
+        Dim fldSystem As Reflection.FieldInfo = GetType(System.Configuration.ConfigurationManager).GetField("configSystem", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+        If fldSystem.GetValue(Nothing)?.GetType().Name = "HttpConfigurationSystem" Then
+            fldSystem.SetValue(Nothing, Activator.CreateInstance(fldSystem.FieldType.Assembly.GetType("System.Configuration.ClientConfigurationSystem"), True))
+        End If
+    End Sub
+
     Public Function NewTempFolder() As String
         Dim strFolder As String = Path.Combine(Path.GetTempPath(), "autobackup-tests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(strFolder)
