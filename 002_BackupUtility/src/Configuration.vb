@@ -34,6 +34,7 @@ Public Class Configuration
                 Me.Show()
                 If Registration.IsCanceled Then
                     MsgBox("You must register the software to use it", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, Text)
+                    Registration.Dispose()
                     End
                 End If
             ElseIf Not IsActiveSubscription Then

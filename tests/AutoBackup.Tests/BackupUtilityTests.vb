@@ -114,9 +114,15 @@ Public Class BackupUtilityTests
                 Dim strWindow As String = __XDoTool("search --sync --onlyvisible --name ^Registration$").Split(CChar(vbLf))(0)
                 Dim arrGeometry As String() = __XDoTool("getwindowgeometry --shell " & strWindow).Split(CChar(vbLf))
                 Dim dicGeometry = arrGeometry.Where(Function(l) l.Contains("=")).ToDictionary(Function(l) l.Split("="c)(0), Function(l) CInt(l.Split("="c)(1)))
+                Dim clickAt = Sub(intX As Integer) __XDoTool(String.Format("mousemove {0} {1} click 1", dicGeometry("X") + dicGeometry("WIDTH") * intX \ 580, dicGeometry("Y") + dicGeometry("HEIGHT") * 259 \ 286))
                 Threading.Thread.Sleep(1000)
-                ' Exit's centre, (355, 259) of the designer's 580 x 286 client area, scaled as the form is.
-                __XDoTool(String.Format("mousemove {0} {1} click 1", dicGeometry("X") + dicGeometry("WIDTH") * 355 \ 580, dicGeometry("Y") + dicGeometry("HEIGHT") * 259 \ 286))
+                ' Save's and Exit's centres, x 239 and 355 at y 259 of the designer's 580 x 286 client
+                ' area, scaled as the form is. Save on blank fields shows its message over the dialog.
+                clickAt(239)
+                Threading.Thread.Sleep(1500)
+                __XDoTool("key Return")
+                Threading.Thread.Sleep(1000)
+                clickAt(355)
                 Assert.False(prcUtility.WaitForExit(3000), "ended before its message")
                 __XDoTool("key Return")
                 Assert.True(prcUtility.WaitForExit(20000), "still running after the message")
