@@ -122,7 +122,7 @@ Public Class Configuration
             grdTaskDetails(grdTaskDetails.Row, "ScheduleType") = cmbOccurance.Text
             grdTaskDetails(grdTaskDetails.Row, "StartFrom") = dtpScheduleTime.Text
             grdTaskDetails(grdTaskDetails.Row, "RepeatDays") = udRepeatDays.Value
-            grdTaskDetails(grdTaskDetails.Row, "IsRepeat") = chkRepeat.Visible
+            grdTaskDetails(grdTaskDetails.Row, "IsRepeat") = chkRepeat.Checked
             grdTaskDetails(grdTaskDetails.Row, "RepeatHours") = udRepeat.Value
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, Text)
@@ -230,9 +230,10 @@ Public Class Configuration
             ElseIf e.KeyCode = Keys.Delete Then
                 ' Cancel leaves the grid untouched.
                 If MsgBox("Are U Sure Want To Delete Row?", MsgBoxStyle.OkCancel, "Delete Confirmation....") = MsgBoxResult.Cancel Then Exit Sub
-                ' With only the header and one data row left, the row is not removed. __DesignGrid
-                ' runs instead, so there is always one entry row.
+                ' With only the header and one data row left, that row is cleared instead: the grid
+                ' drops to its header and __DesignGrid adds a blank entry row, so there is always one.
                 If grdTaskDetails.Rows.Count <= 2 Then
+                    grdTaskDetails.Rows.Count = 1
                     __DesignGrid()
                 Else
                     grdTaskDetails.Rows.Remove(grdTaskDetails.Row)
@@ -386,21 +387,22 @@ Public Class Configuration
     ''' </summary>
     Private Sub __LoadConfiguration()
         Try
-            Dim strLocal As String = dsConfiguration.Tables("LocalSettings").Rows(0).Item("ToLocation")
-            Dim strFTPFolder As String = dsConfiguration.Tables("FTPSettings").Rows(0).Item("RemoteFolder")
-            Dim strFTPIPAddress As String = dsConfiguration.Tables("FTPSettings").Rows(0).Item("FTPIP")
-            Dim strFTPPassword As String = dsConfiguration.Tables("FTPSettings").Rows(0).Item("Password")
-            Dim strFTPPort As String = dsConfiguration.Tables("FTPSettings").Rows(0).Item("Port")
-            Dim strFTPUserName As String = dsConfiguration.Tables("FTPSettings").Rows(0).Item("UserName")
-            Dim strS3BucketName As String = dsConfiguration.Tables("AWSSettings").Rows(0).Item("BucketName")
-            Dim strS3EndPoint As String = dsConfiguration.Tables("AWSSettings").Rows(0).Item("EndPoint")
-            Dim strS3KeyID As String = dsConfiguration.Tables("AWSSettings").Rows(0).Item("KeyID")
-            Dim strS3Secret As String = dsConfiguration.Tables("AWSSettings").Rows(0).Item("AWSSecret")
-            ' Only a stored value of exactly "Yes" shows "Yes"; any other value shows "No".
-            Dim blnS3UseSSL As Boolean = IIf(dsConfiguration.Tables("AWSSettings").Rows(0).Item("UseSSL") = "Yes", True, False)
-            Dim strGClientID As String = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("ClientID")
-            Dim strGClientSecret As String = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("ClientSecret")
-            Dim strGFolderName As String = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("FolderName")
+            ' Read as they are stored, so a null setting shows as a blank field below.
+            Dim strLocal As Object = dsConfiguration.Tables("LocalSettings").Rows(0).Item("ToLocation")
+            Dim strFTPFolder As Object = dsConfiguration.Tables("FTPSettings").Rows(0).Item("RemoteFolder")
+            Dim strFTPIPAddress As Object = dsConfiguration.Tables("FTPSettings").Rows(0).Item("FTPIP")
+            Dim strFTPPassword As Object = dsConfiguration.Tables("FTPSettings").Rows(0).Item("Password")
+            Dim strFTPPort As Object = dsConfiguration.Tables("FTPSettings").Rows(0).Item("Port")
+            Dim strFTPUserName As Object = dsConfiguration.Tables("FTPSettings").Rows(0).Item("UserName")
+            Dim strS3BucketName As Object = dsConfiguration.Tables("AWSSettings").Rows(0).Item("BucketName")
+            Dim strS3EndPoint As Object = dsConfiguration.Tables("AWSSettings").Rows(0).Item("EndPoint")
+            Dim strS3KeyID As Object = dsConfiguration.Tables("AWSSettings").Rows(0).Item("KeyID")
+            Dim strS3Secret As Object = dsConfiguration.Tables("AWSSettings").Rows(0).Item("AWSSecret")
+            ' Only a stored value of exactly "Yes" shows "Yes"; any other value, or none, shows "No".
+            Dim blnS3UseSSL As Boolean = IIf(dsConfiguration.Tables("AWSSettings").Rows(0).Item("UseSSL").ToString() = "Yes", True, False)
+            Dim strGClientID As Object = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("ClientID")
+            Dim strGClientSecret As Object = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("ClientSecret")
+            Dim strGFolderName As Object = dsConfiguration.Tables("GoogleDriveSettings").Rows(0).Item("FolderName")
 
             txtLocalDestinationFolder.Text = IIf(strLocal Is DBNull.Value, "", strLocal)
             txtFTPFolder.Text = IIf(strFTPFolder Is DBNull.Value, "", strFTPFolder)
@@ -472,7 +474,7 @@ Public Class Configuration
             intCount += 1
             txtGoogleDriveSecret.TabIndex = intCount
             intCount += 1
-            txtGoogleDriveSecret.TabIndex = intCount
+            txtGoogleDriveFolder.TabIndex = intCount
             intCount += 1
         Catch ex As Exception
             Throw ex

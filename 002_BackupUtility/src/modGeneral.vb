@@ -51,6 +51,7 @@ Module modGeneral
             ' Read the key from the application's config file
             Try
                 GetAppSetting = System.Configuration.ConfigurationManager.AppSettings(Name)
+                If GetAppSetting Is Nothing Then Return DefaultValue
                 If IsEncrypted Then
                     GetAppSetting = New clsBritevanSecurity().GetDecryptedKey(GetAppSetting, True)
                 End If

@@ -125,9 +125,11 @@ Public Class BackupSyncProcess
             Throw ex
         Finally
             Try
-                ' Runs even when an earlier step fails. If preparation never set the folder, the
-                ' Delete call throws, and that exception is logged and not rethrown.
+                ' Runs even when an earlier step fails, and removes the zip too once it is handed
+                ' on. If preparation never set the folder, the Delete call throws, and that
+                ' exception is logged and not rethrown.
                 Directory.Delete(__strBackupFolder, True)
+                If File.Exists(__FileToUpload) Then File.Delete(__FileToUpload)
             Catch ex As Exception
                 AppendLog(ex.Message, False)
             End Try
@@ -228,13 +230,14 @@ Public Class BackupSyncProcess
                     objFTP.UploadFile(__FileToUpload)
                 Catch ex As Exception
                     Throw ex
+                Finally
+                    objFTP.CloseConnection()
                 End Try
-
-                objFTP.CloseConnection()
 
             End If
 
         Catch ex As Exception
+            Throw ex
         End Try
     End Sub
 
@@ -360,7 +363,7 @@ Public Class BackupSyncProcess
                 ' read as <SnapshotDeviceObject>\Data\a.txt.
                 Dim sSourceFile As String = sItem.Replace(DriveLetter, shadowCopyProperties.SnapshotDeviceObject & "\")
                 Dim sDestFile As String = Path.Combine(sDestFolder, Path.GetFileName(sItem))
-                CopyFileEx(sSourceFile, sDestFile, m_oCPR, 0, 0, 0)
+                If CopyFileEx(sSourceFile, sDestFile, m_oCPR, 0, 0, 0) = 0 Then Throw New Exception("Unable to copy " & sItem)
             Next oFI
             ' The snapshot set is released once this folder's files are copied.
             oVss.DeleteSnapshotSet(oSnapshotSetID, True)

@@ -71,6 +71,7 @@ Namespace Global.System.ServiceProcess
     End Module
 
     Public Class ServiceController
+        Inherits Component
 
         Private ReadOnly __strServiceName As String
 
@@ -102,6 +103,18 @@ Namespace Global.System.ServiceProcess
                 End If
                 If GetState(objKey) <> ServiceControllerStatus.Stopped Then
                     Throw New InvalidOperationException(strMessage, New Win32Exception(1056, "An instance of the service is already running"))
+                End If
+                SetState(objKey, ServiceControllerStatus.Running)
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' Marks a paused service running again; as Windows does, refuses one that is not started.
+        ''' </summary>
+        Public Sub [Continue]()
+            Using objKey As RegistryKey = __OpenService($"Cannot open {__strServiceName} service on computer '.'.", True)
+                If GetState(objKey) = ServiceControllerStatus.Stopped Then
+                    Throw New InvalidOperationException($"Cannot resume {__strServiceName} service on computer '.'.", New Win32Exception(1062, "The service has not been started"))
                 End If
                 SetState(objKey, ServiceControllerStatus.Running)
             End Using

@@ -81,10 +81,10 @@ Public Class BackupSyncTests
                 Assert.Equal("gamma", objReader.ReadToEnd())
             End Using
         End Using
-        ' The copy made for the zip is gone; the zip stays in tmp.
+        ' The copy made for the zip is gone, and so is the zip in tmp.
         Dim strName As String = Path.GetFileNameWithoutExtension(strZip)
         Assert.False(Directory.Exists(Path.Combine(BinFolder, "tmp", strName)))
-        Assert.True(File.Exists(Path.Combine(BinFolder, "tmp", strName & ".zip")))
+        Assert.False(File.Exists(Path.Combine(BinFolder, "tmp", strName & ".zip")))
     End Sub
 
     <Fact>
@@ -106,6 +106,12 @@ Public Class BackupSyncTests
         Assert.Matches("^Docs_\d{17}\.zip$", Path.GetFileName(strZip))
         Assert.Equal(strDestination & "\" & Path.GetFileName(strZip), strLog.Last())
         AssertBackupZip(strZip)
+
+        ' A file that cannot be copied stops the backup and is named in the log.
+        Dim strLink As String = Path.Combine(objConfig.Configuration.Tables("TaskDetails").Rows(0)("SourcePath"), "gone.txt")
+        Process.Start("ln", "-s missing-target """ & strLink & """").WaitForExit()
+        Assert.Equal("Unable to copy " & strLink, RunBackup("Nightly").Last())
+        Assert.Single(Directory.GetFiles(strDestination))
     End Sub
 
     <Fact>
@@ -123,6 +129,11 @@ Public Class BackupSyncTests
 
         Assert.Equal("Backup Type : FTP Server", RunBackup("Nightly").Last())
         AssertBackupZip(Assert.Single(Directory.GetFiles(Path.Combine(Environment.GetEnvironmentVariable("AUTOBACKUP_FTP_ROOT"), strRemoteFolder))))
+
+        ' A refused login is logged.
+        drFTP("Password") = "wrong"
+        objConfig.SaveConfiguration()
+        Assert.StartsWith("The remote server returned an error: (530)", RunBackup("Nightly")(2))
     End Sub
 
     <Fact>

@@ -188,6 +188,8 @@ Public Class BackupUtilityTests
             Dim ex As Exception = Assert.Throws(Of TargetInvocationException)(Sub() __Call(frm, "Register"))
             Assert.Equal(REFUSAL, ex.InnerException.Message)
         End Using
+        ' A setting missing from the .config file gives the default asked for.
+        Assert.Equal("none", ModGeneral.GetMethod("GetAppSetting").Invoke(Nothing, {"NoSuchSetting", False, "none", Nothing}))
     End Sub
 
     <Fact>
@@ -263,6 +265,19 @@ Public Class BackupUtilityTests
                 CType(objPage(0), Button).PerformClick()
                 Assert.Same(objPage(1), c("tbOptions").SelectedTab)
             Next
+        End Using
+
+        ' Settings stored as null show as blank fields.
+        objConfig = __Config()
+        For Each strTable As String In {"LocalSettings", "FTPSettings", "AWSSettings", "GoogleDriveSettings"}
+            Dim drwSettings As DataRow = objConfig.Configuration.Tables(strTable).Rows(0)
+            For Each dcSetting As DataColumn In drwSettings.Table.Columns
+                If Not dcSetting.ColumnName.EndsWith("_Id") Then drwSettings(dcSetting) = DBNull.Value
+            Next
+        Next
+        Using frm As BackupUtility.Configuration = __OpenBehindTheCheck(objConfig)
+            Assert.Equal("", __Get(frm, "txtFTPUserName").Text)
+            Assert.Equal("No", __Get(frm, "cmbS3SSL").Text)
         End Using
     End Sub
 

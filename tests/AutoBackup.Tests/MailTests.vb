@@ -22,8 +22,8 @@ Public Class MailTests
     End Function
 
     ''' <summary>
-    ''' Runs a send that fails, closing the message box MailClient shows for the failure (modal under
-    ''' Xvfb); returns how many boxes were shown.
+    ''' Runs a send that fails, closing any message box shown for the failure (modal under Xvfb);
+    ''' returns how many boxes were shown.
     ''' </summary>
     Private Function ClosingMessageBoxes(ByVal Send As Action) As Integer
         Dim intShown As Integer = 0
@@ -62,6 +62,11 @@ Public Class MailTests
         Assert.Contains("filename=report.txt", strMessage)
         Assert.Contains(Convert.ToBase64String(Text.Encoding.UTF8.GetBytes("backup report")), strMessage)
         Assert.Equal("", objMail.Log)
+        ' The attachment is let go once sent, and the next mail without attachments carries none.
+        Using fsAttachment As New FileStream(strAttachment, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        Assert.True(objMail.SendEmail("127.0.0.1", "backup@example.com", "Auto Backup", "ops@example.com", "Ops", "secret", SmtpPort, "", "", "Backup again", "done", "SSPL"))
+        Assert.DoesNotContain("filename=report.txt", ReceivedMessages().Single(Function(m) m.Contains("Subject: Backup again")))
     End Sub
 
     <Fact>
@@ -74,22 +79,23 @@ Public Class MailTests
     End Sub
 
     <Fact>
-    Public Sub SendEmail_FailedSendsAreShownAndLogged()
+    Public Sub SendEmail_FailedSendsAreLoggedAndReported()
         Dim strLogFolder As String = AppDomain.CurrentDomain.BaseDirectory
         Dim strOldLogs As String() = Directory.GetFiles(strLogFolder, "*.log")
         Dim objMail As New MailClient()
         Dim blnSent As Boolean = True
-        Assert.Equal(1, ClosingMessageBoxes(Sub() blnSent = objMail.SendEmail("127.0.0.1", "backup@example.com", "Auto Backup", "not an address", "Ops", "secret", SmtpPort, "no", "", "Backup done", "done", "SSPL")))
+        Assert.Equal(0, ClosingMessageBoxes(Sub() blnSent = objMail.SendEmail("127.0.0.1", "backup@example.com", "Auto Backup", "not an address", "Ops", "secret", SmtpPort, "no", "", "Backup done", "done", "SSPL")))
         Assert.False(blnSent)
         Assert.StartsWith("ERROR: Send email via Web failed. Method: SingleEmail, Parameters: not an address", objMail.Log)
+        Assert.Contains("at System.Net.Mail.", objMail.Log)
         Dim strLog As String = Assert.Single(Directory.GetFiles(strLogFolder, "*.log").Except(strOldLogs))
         Assert.Equal(objMail.Log, File.ReadAllText(strLog))
         File.Delete(strLog)
 
-        ' With several recipients a failed one is logged and the others still get the message.
+        ' With several recipients a failed one is logged and reported, and the others still get the message.
         objMail = New MailClient()
-        Assert.Equal(1, ClosingMessageBoxes(Sub() blnSent = objMail.SendEmail("127.0.0.1", "backup@example.com", "Auto Backup", "not an address,ops@example.com", "Ops", "secret", SmtpPort, "no", "", "Backup done", "done", "SSPL")))
-        Assert.True(blnSent)
+        Assert.Equal(0, ClosingMessageBoxes(Sub() blnSent = objMail.SendEmail("127.0.0.1", "backup@example.com", "Auto Backup", "not an address,ops@example.com", "Ops", "secret", SmtpPort, "no", "", "Backup done", "done", "SSPL")))
+        Assert.False(blnSent)
         Assert.StartsWith("ERROR: Send email via Web failed. Method: MultipleEmail", objMail.Log)
         Assert.Contains("X-RcptTo: ops@example.com", Assert.Single(ReceivedMessages()))
         File.Delete(Assert.Single(Directory.GetFiles(strLogFolder, "*.log").Except(strOldLogs)))

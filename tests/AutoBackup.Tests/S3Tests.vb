@@ -45,6 +45,7 @@ Public Class S3Tests
 
         Assert.Equal({"a.zip"}, __objS3.ListingFiles(__strBucket, "backups/daily"))
         Assert.Equal({"b.zip", "daily/", "daily/a.zip"}, __objS3.ListingFiles(__strBucket, "backups/"))
+        Assert.Equal({"backups/b.zip", "backups/daily/", "backups/daily/a.zip"}, __objS3.ListingFiles(__strBucket))
     End Sub
 
     <Fact>
@@ -104,7 +105,11 @@ Public Class S3Tests
     <Fact>
     Public Sub MissingBucketAndMissingKey()
         Dim strTarget As String = NewTempFolder() & "/"
+        Dim strMissing As String = Guid.NewGuid().ToString("N") & ".zip"
         Assert.Equal("Bucket does not exist", __objS3.CreateFolder(__strBucket, {"backups"}))
+        File.WriteAllText(strTarget & "a.zip", "a.zip")
+        Assert.Equal("Bucket does not exist", __objS3.AddFilesToFolder(strTarget & "a.zip", __strBucket, "backups"))
+        Assert.Equal("Bucket does not exist", __objS3.OpenFile(__strBucket, "backups", strMissing))
         Assert.Equal("Bucket does not exist", __objS3.DeleteFileFromFolder(__strBucket, "backups", "a.zip"))
         Assert.Equal("Bucket does not exist", __objS3.GetFileFromFolder(__strBucket, "backups", "a.zip", strTarget))
         Assert.Equal("Bucket does not exist", __objS3.DownloadFile(__strBucket, "backups", "a.zip"))
@@ -118,6 +123,7 @@ Public Class S3Tests
         ' A file that is not there is no error: nothing is written.
         Assert.Equal("", __objS3.GetFileFromFolder(__strBucket, "backups", "b.zip", strTarget))
         Assert.False(File.Exists(strTarget & "b.zip"))
+        Assert.Equal("File does not exist", __objS3.OpenFile(__strBucket, "backups", strMissing))
     End Sub
 
 End Class

@@ -6,6 +6,7 @@ Public Class SchedulerTests
     <Theory>
     <InlineData("0 30 2 1/3 * ?", BS_OccuranceEnum.Daily)>
     <InlineData("0 0 8 ? * MON,FRI", BS_OccuranceEnum.Weekly)>
+    <InlineData("0 0 8/4 ? * MON,FRI", BS_OccuranceEnum.Weekly)>
     <InlineData("0 0 3 15 1,4,7 ?", BS_OccuranceEnum.Monthly)>
     <InlineData("0 0 3 ? 1,7 2#2", BS_OccuranceEnum.Monthly)>
     <InlineData("0 0 3 ? 6 5L", BS_OccuranceEnum.Monthly)>

@@ -58,6 +58,11 @@ Public Class WindowsHostTests
             Assert.Equal(SM_StartStopServiceEnum.Stopped, objManager.StopService(strName))
             Assert.Equal(SM_StartStopServiceEnum.RequestSend, objManager.StartService(strName, False))
             Assert.Equal(SM_StartStopServiceEnum.RequestSend, objManager.StopService(strName, False))
+            ' A paused service is resumed, not started again.
+            Using objKey As RegistryKey = Registry.LocalMachine.OpenSubKey("System\CurrentControlSet\Services\" & strName, True)
+                objKey.SetValue("CurrentState", CInt(SM_ServiceStatusEnum.Paused))
+            End Using
+            Assert.Equal(SM_StartStopServiceEnum.Started, objManager.StartService(strName))
             Assert.Null(objManager.LastException)
 
             Assert.True(objManager.Uninstall(strName))

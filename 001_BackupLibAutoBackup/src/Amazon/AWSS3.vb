@@ -225,7 +225,7 @@ Public Class AWSS3
             Try
                 If Not DoesS3BucketExistV2(__objClient, BucketName) Then
                     Dim CreateFolderName() As String = FolderName.Split("/"c)
-                    CreateFolder(BucketName, CreateFolderName)
+                    strMsg = CreateFolder(BucketName, CreateFolderName)
                 Else
                     Dim FilePath As String = FileName
 
@@ -279,7 +279,7 @@ Public Class AWSS3
                                 If Not strName = "" Then lstFiles.Add(strName)
                             End If
                         Else
-                            lstFiles.Add(Replace(entry.Key, FolderName, ""))
+                            lstFiles.Add(entry.Key)
                         End If
                     Next
                     ' Paging continues from NextMarker until a response is not truncated.
@@ -378,10 +378,11 @@ Public Class AWSS3
                                 Dim objrequest As New Global.Amazon.S3.Model.GetObjectRequest
                                 objrequest.BucketName = BucketName
                                 objrequest.Key = entry.Key
-                                Dim fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
-                                ' Target and FileName are joined with no separator, so Target must
-                                ' end with one, for example "C:\restore\" plus "a.zip".
-                                fileContent.WriteResponseStreamToFile(Target + FileName)
+                                Using fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
+                                    ' Target and FileName are joined with no separator, so Target must
+                                    ' end with one, for example "C:\restore\" plus "a.zip".
+                                    fileContent.WriteResponseStreamToFile(Target + FileName)
+                                End Using
                                 ' Leaves both loops after the first match; when nothing matches,
                                 ' no file is written and the result is empty.
                                 GoTo GCloseLoop
@@ -413,6 +414,9 @@ GCloseLoop:
     Public Function OpenFile(BucketName As String, FolderName As String, FileName As String) As String
         Dim strMsg As String = ""
         Dim strStatus = DownloadFile(BucketName, FolderName, FileName)
+        ' No matching key downloads nothing, so there is no file to open.
+        If strStatus = "" AndAlso Not System.IO.File.Exists(System.IO.Path.GetTempPath() & FileName) Then strStatus = "File does not exist"
+        strMsg = strStatus
         If strStatus = "" Then
             ' Starts the file through the shell, so it opens in whatever program is associated
             ' with its extension. Mono 6.8's shell start never reaches the desktop's opener for a
@@ -480,10 +484,11 @@ GCloseLoop:
 
                                 objrequest.BucketName = BucketName
                                 objrequest.Key = entry.Key
-                                Dim fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
-                                ' OpenFile relies on this exact path, the temp folder plus
-                                ' FileName.
-                                fileContent.WriteResponseStreamToFile(strTargetPath + FileName)
+                                Using fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
+                                    ' OpenFile relies on this exact path, the temp folder plus
+                                    ' FileName.
+                                    fileContent.WriteResponseStreamToFile(strTargetPath + FileName)
+                                End Using
                                 GoTo GCloseLoop
                             End If
                         Next
@@ -529,10 +534,11 @@ GCloseLoop:
                                 Dim objrequest As New Global.Amazon.S3.Model.GetObjectRequest
                                 objrequest.BucketName = BucketName
                                 objrequest.Key = entry.Key
-                                Dim fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
-                                ' TargetPath is concatenated directly, so it must end with a
-                                ' directory separator.
-                                fileContent.WriteResponseStreamToFile(TargetPath + FileName)
+                                Using fileContent As Global.Amazon.S3.Model.GetObjectResponse = __objClient.GetObject(objrequest)
+                                    ' TargetPath is concatenated directly, so it must end with a
+                                    ' directory separator.
+                                    fileContent.WriteResponseStreamToFile(TargetPath + FileName)
+                                End Using
                                 GoTo GCloseLoop
                             End If
                         Next

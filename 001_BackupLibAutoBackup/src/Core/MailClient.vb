@@ -29,6 +29,7 @@ Public Class MailClient
            ByVal ToEmail As String, ByVal ToName As String, ByVal Password As String, ByVal Port As Integer, ByVal Secure As String, ByVal CCMail As String, ByVal Subject As String, ByVal Message As String,
            ByVal Attachments As String) As Boolean
         Try
+            __arrAttachments = Nothing
             If Attachments <> "SSPL" Then
                 __arrAttachments = Attachments.Split(","c)
             End If
@@ -113,6 +114,7 @@ Public Class MailClient
                     End Try
                 Next
 
+                If iCount > 0 Then Return False
                 iCount += 1
             Else
                 'SINGLE MAIL (SMTP)
@@ -148,47 +150,47 @@ Public Class MailClient
         ByVal MessageBody As String) As Boolean
 
         Try
-            Dim SMTPClient As New SmtpClient()
-            Dim MailMessage As New MailMessage()
+            ' The attachments are disposed as well, which closes their files (Mono's MailMessage does
+            ' not dispose them itself).
+            Using SMTPClient As New SmtpClient(), MailMessage As New MailMessage(), MailAttachments As AttachmentCollection = MailMessage.Attachments
 
-            'SMTPCLIENT
-            SMTPClient.Credentials = New NetworkCredential(FromEmail, Password)
-            SMTPClient.Port = Port
-            SMTPClient.Host = MailServer
+                'SMTPCLIENT
+                SMTPClient.Credentials = New NetworkCredential(FromEmail, Password)
+                SMTPClient.Port = Port
+                SMTPClient.Host = MailServer
 
-            SMTPClient.EnableSsl = IIf(Secure.Trim.Length = 0 Or Secure.ToLower = "no", False, True)
+                SMTPClient.EnableSsl = IIf(Secure.Trim.Length = 0 Or Secure.ToLower = "no", False, True)
 
-            'MAILMESSAGE
-            MailMessage.From = New MailAddress(FromEmail, FromName)
-            MailMessage.To.Add(ToEmail)
+                'MAILMESSAGE
+                MailMessage.From = New MailAddress(FromEmail, FromName)
+                MailMessage.To.Add(ToEmail)
 
-            If Not CCMail Is Nothing AndAlso CCMail.Length > 0 Then
-                MailMessage.CC.Add(CCMail)
-            End If
+                If Not CCMail Is Nothing AndAlso CCMail.Length > 0 Then
+                    MailMessage.CC.Add(CCMail)
+                End If
 
-            MailMessage.Subject = Subject
-            MailMessage.SubjectEncoding = Encoding.UTF8
+                MailMessage.Subject = Subject
+                MailMessage.SubjectEncoding = Encoding.UTF8
 
-            MailMessage.Body = MessageBody
-            MailMessage.BodyEncoding = Encoding.UTF8
+                MailMessage.Body = MessageBody
+                MailMessage.BodyEncoding = Encoding.UTF8
 
-            'SET THIS TO TRUE TO SEND HTML CONTENT
-            MailMessage.IsBodyHtml = True
+                'SET THIS TO TRUE TO SEND HTML CONTENT
+                MailMessage.IsBodyHtml = True
 
-            'ATTACHMENT
-            If Not __arrAttachments Is Nothing AndAlso __arrAttachments.Count > 0 Then
-                For Each strAttachment As String In __arrAttachments
-                    MailMessage.Attachments.Add(New Attachment(strAttachment))
-                Next
-            End If
+                'ATTACHMENT
+                If Not __arrAttachments Is Nothing AndAlso __arrAttachments.Count > 0 Then
+                    For Each strAttachment As String In __arrAttachments
+                        MailMessage.Attachments.Add(New Attachment(strAttachment))
+                    Next
+                End If
 
-            SMTPClient.Send(MailMessage)
+                SMTPClient.Send(MailMessage)
 
-            Return True
+                Return True
+            End Using
         Catch ex As Exception
-            MsgBox(ex.Message)
-
-            Throw ex
+            Throw
         End Try
     End Function
 

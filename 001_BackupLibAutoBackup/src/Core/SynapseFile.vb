@@ -93,8 +93,8 @@ Public Class SynapseFile
             Throw New Exception("Please check to make sure the path and filename are correct and if the file exists")
 
         Catch e As Exception
-            fsInput.Close()
-            fsOutput.Close()
+            If Not fsInput Is Nothing Then fsInput.Close()
+            If Not fsOutput Is Nothing Then fsOutput.Close()
 
             Throw New Exception("This File can not be encrypted.")
         End Try
@@ -172,14 +172,14 @@ Public Class SynapseFile
             csCryptoStream.Close()
             memOutput.Close()
             fsInput.Close()
-            strOutput = Encoding.Default.GetString(bytOutput)
+            strOutput = Encoding.UTF8.GetString(bytOutput)
 
         Catch ex As Exception When Err.Number = 53
             Throw New Exception("Please check to make sure the path and filename are correct and if the file exists")
 
         Catch ex As Exception
-            fsInput.Close()
-            memOutput.Close()
+            If Not fsInput Is Nothing Then fsInput.Close()
+            If Not memOutput Is Nothing Then memOutput.Close()
 
             Throw New Exception(ex.Message + vbCrLf + ex.StackTrace + vbCrLf + "This File can not be encrypted.")
         End Try

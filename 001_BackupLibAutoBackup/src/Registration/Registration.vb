@@ -946,9 +946,7 @@ Public NotInheritable Class CompInfo
                 )
 
             If err <> 0 Then
-                ' The parameterless Win32Exception takes its code from the last Win32 error, not
-                ' from err.
-                Throw New Win32Exception
+                Throw New Win32Exception(err)
             End If
 
             ' PtrToStringUni copies the name into a managed string, so the copy survives the

@@ -556,6 +556,7 @@ Namespace Scheduler
                     Next
 
                     strDayOfWeek = strDayOfWeek.TrimEnd(",")
+                    strSecond = "0"
 
                     If Me.RepeatTask Then
 
@@ -568,7 +569,6 @@ Namespace Scheduler
 
                     Else
 
-                        strSecond = "0"
                         strHour = strHrCalc
                         strMinute = strMinCalc
 

@@ -58,8 +58,8 @@ Namespace Scheduler
         End Enum
 
         ''' <summary>
-        ''' Replaced on every status query. StartService and StopService then act on the controller
-        ''' that the query created.
+        ''' Replaced, and the old one disposed, on every status query. StartService and StopService
+        ''' then act on the controller that the query created.
         ''' </summary>
         Private objService As ServiceController
         Private objAssemblyInstaller As Configuration.Install.AssemblyInstaller
@@ -92,12 +92,14 @@ Namespace Scheduler
                 ' An existing key under HKLM Services counts as installed, so a stopped or
                 ' disabled service still reports Yes. A registry access error returns Err and sets
                 ' LastException.
-                If Microsoft.Win32.Registry.LocalMachine.OpenSubKey($"System\CurrentControlSet\Services\{ServiceName}") Is Nothing Then
+                Dim objKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey($"System\CurrentControlSet\Services\{ServiceName}")
+                If objKey Is Nothing Then
 
                     enmVal = AppConstants.Synapse_TriStateEnum.No
 
                 Else
 
+                    objKey.Close()
                     enmVal = AppConstants.Synapse_TriStateEnum.Yes
 
                 End If
@@ -127,6 +129,7 @@ Namespace Scheduler
 
                 ' For a name with no matching service, reading Status throws, and the method
                 ' returns Failed.
+                If objService IsNot Nothing Then objService.Dispose()
                 objService = New ServiceController(ServiceName)
                 enmStatus = objService.Status
 
@@ -152,15 +155,16 @@ Namespace Scheduler
 
                 Dim blnStartNow As Boolean = False
                 ' This first read uses RequestSent False. Running maps to AlreadyRunning and no
-                ' start is sent. Stopped or Paused sets blnStartNow. If the status query fails,
-                ' the result is Unspecified and LastException keeps the cause.
+                ' start is sent. Stopped or Paused sets blnStartNow; a paused service is resumed
+                ' rather than started. If the status query fails, the result is Unspecified and
+                ' LastException keeps the cause.
                 enmStatus = __GetStatusBeforeOrAfterStart(ServiceName, blnStartNow, False)
 
                 If blnStartNow Then
 
                     If objService Is Nothing Then objService = New ServiceController(ServiceName)
 
-                    objService.Start()
+                    If objService.Status = ServiceControllerStatus.Paused Then objService.Continue() Else objService.Start()
 
                     If WaitForStatus Then
 
