@@ -9,16 +9,16 @@ cleanup() { for p in "${pids[@]}"; do kill "$p" 2>/dev/null || true; done; }
 trap cleanup EXIT
 
 dotnet build AutoBackup.sln -nologo -v quiet
-# Licence-server stand-in (issue 5) on 127.0.0.1:8731; it always refuses.
+# Licence-server stand-in on 127.0.0.1:8731; it always refuses.
 mono bin/LicenceServer.exe >/dev/null & pids+=($!)
-# BackupSync's servers (issue 4): an FTP server from Debian's pyftpdlib on 2121 (user backup,
+# BackupSync's servers: an FTP server from Debian's pyftpdlib on 2121 (user backup,
 # password backup) and the Google Drive stand-in on 8732, each on a folder the tests look into.
 export AUTOBACKUP_FTP_ROOT=$(mktemp -d) AUTOBACKUP_DRIVE_STORE=$(mktemp -d)
 /usr/bin/python3 -m pyftpdlib -i 127.0.0.1 -p 2121 -w -d "$AUTOBACKUP_FTP_ROOT" -u backup -P backup >/dev/null 2>&1 & pids+=($!)
 mono bin/GoogleDriveStandIn.exe "$AUTOBACKUP_DRIVE_STORE" >/dev/null 2>&1 & pids+=($!)
 for port in 2121 8732; do for _ in $(seq 50); do (exec 3<>/dev/tcp/127.0.0.1/$port) 2>/dev/null && break; sleep 0.2; done; done
 
-# Issue 6: the SMTP server (Debian's python3-aiosmtpd: each message it receives goes into the maildir
+# The SMTP server (Debian's python3-aiosmtpd: each message it receives goes into the maildir
 # beside the tests), the S3 stand-in (stubs/S3StandIn, keeping its buckets beside the tests) and
 # OpenFile's opener (Debian's xdg-open, whose desktop entry copies each file it opens into "opened").
 tests_bin=$PWD/tests/AutoBackup.Tests/bin
