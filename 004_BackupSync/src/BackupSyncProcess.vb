@@ -104,7 +104,7 @@ Public Class BackupSyncProcess
 
             'Create a Copy Files
             AppendLog("Preparing Backup from " & __strSourcePath, False)
-            If Not __PrepareBacukp() Then
+            If Not __PrepareBackup() Then
                 Throw New Exception("Unable to prepare backup")
             End If
 
@@ -189,14 +189,14 @@ Public Class BackupSyncProcess
             Dim strFTPPassword As String = ""
             Dim strFTPAddress As String = ""
             Dim strFTPRemoteFolder As String = ""
-            Dim m_intFTPPort As Integer
+            Dim intFTPPort As Integer
 
             Try
                 strFTPUserName = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("UserName")
                 strFTPPassword = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("Password")
                 strFTPAddress = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("FTPIP")
                 strFTPRemoteFolder = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("RemoteFolder")
-                m_intFTPPort = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("Port")
+                intFTPPort = __objConfig.Configuration.Tables("FTPSettings").Rows(0).Item("Port")
             Catch ex As Exception
                 Throw ex
             End Try
@@ -207,13 +207,13 @@ Public Class BackupSyncProcess
             Try
                 ' A second login is attempted only when this one throws. A False result skips the
                 ' upload and is not retried.
-                objFTP = New BackupLib.AutoBackup.FTP.FTP(strFTPAddress, strFTPRemoteFolder, strFTPUserName, strFTPPassword, m_intFTPPort)
+                objFTP = New BackupLib.AutoBackup.FTP.FTP(strFTPAddress, strFTPRemoteFolder, strFTPUserName, strFTPPassword, intFTPPort)
                 If objFTP.Login Then
                     blnFtpLogin = True
                 End If
             Catch ex As Exception
                 Try
-                    objFTP = New BackupLib.AutoBackup.FTP.FTP(strFTPAddress, strFTPRemoteFolder, strFTPUserName, strFTPPassword, m_intFTPPort)
+                    objFTP = New BackupLib.AutoBackup.FTP.FTP(strFTPAddress, strFTPRemoteFolder, strFTPUserName, strFTPPassword, intFTPPort)
                     If objFTP.Login Then
                         blnFtpLogin = True
                     End If
@@ -258,7 +258,7 @@ Public Class BackupSyncProcess
     End Sub
 
 
-    Private Function __PrepareBacukp() As Boolean
+    Private Function __PrepareBackup() As Boolean
         Try
             Dim strFolder As String = New DirectoryInfo(__strSourcePath).Name
             __strBackupFolder = My.Application.Info.DirectoryPath & "\tmp"
@@ -403,7 +403,6 @@ Public Class BackupSyncProcess
             If ShowOnScreen Then
                 Console.WriteLine(strMessage)
             End If
-            strMessage = strMessage
             ' Messages sent before the log file exists are dropped. Logging errors are swallowed
             ' so that logging never stops a run.
             If File.Exists(__LogFileName) Then
