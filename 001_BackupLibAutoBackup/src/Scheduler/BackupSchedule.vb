@@ -652,7 +652,6 @@ Namespace Scheduler
                     Else
 
                         strDayOfMonth = "?"
-                        strDayOfWeek = ""
                         ' The day number comes first, then the week suffix. Tuesday in the last
                         ' week gives "2L", and Friday in the first week gives "5#1".
                         strDayOfWeek = CInt(Me.DayOfWeek)
@@ -700,14 +699,14 @@ Namespace Scheduler
 
             Dim strWeekName As String = ""
             ' Numbers outside 0 to 6 match no case and give an empty name.
-            Select Case CInt(WeekNum)
-                Case Is = WeekNum.Monday : strWeekName = "MON"
-                Case Is = WeekNum.Tuesday : strWeekName = "TUE"
-                Case Is = WeekNum.Wedenesday : strWeekName = "WED"
-                Case Is = WeekNum.Thursday : strWeekName = "THU"
-                Case Is = WeekNum.Friday : strWeekName = "FRI"
-                Case Is = WeekNum.Saturday : strWeekName = "SAT"
-                Case Is = WeekNum.Sunday : strWeekName = "SUN"
+            Select Case WeekNum
+                Case Is = BS_IntervalDayOfWeekEnum.Monday : strWeekName = "MON"
+                Case Is = BS_IntervalDayOfWeekEnum.Tuesday : strWeekName = "TUE"
+                Case Is = BS_IntervalDayOfWeekEnum.Wedenesday : strWeekName = "WED"
+                Case Is = BS_IntervalDayOfWeekEnum.Thursday : strWeekName = "THU"
+                Case Is = BS_IntervalDayOfWeekEnum.Friday : strWeekName = "FRI"
+                Case Is = BS_IntervalDayOfWeekEnum.Saturday : strWeekName = "SAT"
+                Case Is = BS_IntervalDayOfWeekEnum.Sunday : strWeekName = "SUN"
             End Select
 
             Return strWeekName
