@@ -55,15 +55,14 @@ Public Class MailClient
            ByVal ToEmail As String, ByVal ToName As String, ByVal Password As String, ByVal Port As Integer, ByVal Secure As String, ByVal CCMail As String, ByVal Subject As String, ByVal Message As String) As Boolean
 
         If ToEmail.Contains(";") Then
-            ToName = Replace(ToName.ToString, ";", ",")
+            ToName = Replace(ToName, ";", ",")
             ToName = ToName.ToString
 
-            ToEmail = Replace(ToEmail.ToString, ";", ",")
+            ToEmail = Replace(ToEmail, ";", ",")
         End If
 
         If CCMail.Contains(";") Then
-            CCMail = Replace(CCMail.ToString, ";", ",")
-            CCMail = CCMail.ToString
+            CCMail = Replace(CCMail, ";", ",")
         End If
 
         Return __SendMailBySMTP(MailServer, FromEmail, FromName, ToEmail, ToName, Password, Port, Secure, CCMail, Subject, Message)
@@ -115,7 +114,6 @@ Public Class MailClient
                 Next
 
                 If iCount > 0 Then Return False
-                iCount += 1
             Else
                 'SINGLE MAIL (SMTP)
 
