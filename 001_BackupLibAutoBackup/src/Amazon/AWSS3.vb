@@ -227,9 +227,7 @@ Public Class AWSS3
                     Dim CreateFolderName() As String = FolderName.Split("/"c)
                     strMsg = CreateFolder(BucketName, CreateFolderName)
                 Else
-                    Dim FilePath As String = FileName
-
-                    Dim fileInfo As New System.IO.FileInfo(FilePath)
+                    Dim fileInfo As New System.IO.FileInfo(FileName)
                     ' Only the file's own name goes into the key: "C:\data\a.zip" in folder
                     ' "backups" becomes "backups/a.zip".
                     Dim FullFileName As String = String.Format("{0}/{1}", FolderName, fileInfo.Name)
@@ -238,7 +236,7 @@ Public Class AWSS3
                     putReq.BucketName = BucketName
                     putReq.Key = FullFileName
                     ' With FilePath set, the SDK reads the upload from the local file on disk.
-                    putReq.FilePath = FilePath
+                    putReq.FilePath = FileName
                     __objClient.PutObject(putReq)
                 End If
             Catch ex As Exception
@@ -272,7 +270,7 @@ Public Class AWSS3
                     For i As Integer = 0 To response.S3Objects.Count - 1
                         Dim entry = response.S3Objects(i)
                         If FolderName <> "/" Then
-                            If entry.Key.ToString().StartsWith(FolderName) Then
+                            If entry.Key.StartsWith(FolderName) Then
                                 Dim strName As String = Replace(entry.Key, FolderName, "")
                                 ' The placeholder object's own key equals FolderName and would
                                 ' become an empty name, so it is skipped.
@@ -412,11 +410,9 @@ GCloseLoop:
     ''' <param name="FileName"></param>
     ''' <returns></returns>
     Public Function OpenFile(BucketName As String, FolderName As String, FileName As String) As String
-        Dim strMsg As String = ""
         Dim strStatus = DownloadFile(BucketName, FolderName, FileName)
         ' No matching key downloads nothing, so there is no file to open.
         If strStatus = "" AndAlso Not System.IO.File.Exists(System.IO.Path.GetTempPath() & FileName) Then strStatus = "File does not exist"
-        strMsg = strStatus
         If strStatus = "" Then
             ' Starts the file through the shell, so it opens in whatever program is associated
             ' with its extension. Mono 6.8's shell start never reaches the desktop's opener for a
@@ -427,7 +423,7 @@ GCloseLoop:
                 Process.Start(System.IO.Path.GetTempPath() & FileName)
             End If
         End If
-        Return strMsg
+        Return strStatus
     End Function
     ''' <summary>
     ''' Copying the File from one source to Dest folder
