@@ -82,7 +82,7 @@ Public Class SynapseFile
 
                 csCryptoStream.Write(bytBuffer, 0, intBytesInCurrentBlock)
 
-                lngBytesProcessed = lngBytesProcessed + CLng(intBytesInCurrentBlock)
+                lngBytesProcessed = lngBytesProcessed + intBytesInCurrentBlock
             End While
 
             csCryptoStream.Close()
@@ -111,9 +111,7 @@ Public Class SynapseFile
 
             Dim csCryptoStream As CryptoStream
             Dim cspRijndael As RijndaelManaged = New RijndaelManaged()
-            Dim bytResults As Byte() = {}
 
-            Dim inputBuffer As Byte() = UTF8Encoding.UTF8.GetBytes(strInput)
             csCryptoStream = New CryptoStream(memOutput, cspRijndael.CreateEncryptor(bytKey, bytIV), CryptoStreamMode.Write)
 
             bytOutput = UTF8Encoding.UTF8.GetBytes(strInput)
@@ -156,8 +154,6 @@ Public Class SynapseFile
 
             memOutput.SetLength(0)
 
-            Dim lngFileLength As Long = fsInput.Length
-
             Dim csCryptoStream As CryptoStream
             Dim cspRijndael As RijndaelManaged = New RijndaelManaged()
 
@@ -189,7 +185,6 @@ Public Class SynapseFile
 
     Public Function DecryptFile(ByVal strFileName As String) As String
         Dim str As String
-        Dim strText As String
         Try
             strFileToDecrypt = strFileName
             If strFileToDecrypt.Length > 0 Then
@@ -202,7 +197,6 @@ Public Class SynapseFile
                 End While
 
                 strOutputDecrypt = strFileToDecrypt.Substring(0, strFileToDecrypt.Length - 8)
-                strText = strFileToDecrypt.Substring(0, intCount + 1)
                 strOutputDecrypt = strOutputDecrypt.Substring(intCount + 1)
                 strOutputDecrypt = Application.StartupPath + "\tmp\" + strOutputDecrypt.Replace("_"c, "."c)
 
