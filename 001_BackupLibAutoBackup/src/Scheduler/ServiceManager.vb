@@ -253,16 +253,13 @@ Namespace Scheduler
 
                 If StartMode = SM_ServiceStartModeEnum.Unspecified Then Throw New ArgumentException("Invalid value passed at StartMode")
 
-                Dim arrComand() As String = {""}
-                Dim strCommandParam As String = ""
                 Dim objListDictionary As Collections.Specialized.ListDictionary = New Collections.Specialized.ListDictionary
 
                 ' ServiceInstaller takes the executable path from the context's assemblypath
                 ' parameter.
-                strCommandParam = $"/assemblypath={ExePath}"
-                arrComand(0) = strCommandParam
+                Dim arrCommand() As String = {$"/assemblypath={ExePath}"}
 
-                Dim objInstallContext As New Configuration.Install.InstallContext(LogPath, arrComand)
+                Dim objInstallContext As New Configuration.Install.InstallContext(LogPath, arrCommand)
 
                 objProcessInstaller = New ServiceProcessInstaller
                 objInstaller = New ServiceInstaller()
