@@ -27,11 +27,8 @@ Public Class clsBritevanSecurity
     Public Function GetCPUId() As String
         Try
             Dim cpuIdentity As String = String.Empty
-            Dim Address As String
 
             ''  To Retrieve Identity of CPU
-            cpuIdentity = String.Empty
-            Address = String.Empty
             Dim cpuClass As New ManagementClass("Win32_Processor")
             Dim objCPU As ManagementObject
             Dim cpuCol As ManagementObjectCollection = cpuClass.GetInstances
