@@ -273,7 +273,7 @@ Public Class Configuration
         Try
             ' These entries must match, character for character, the strings __IsValid compares
             ' BackupType against. Otherwise the destination checks for that type never run.
-            Dim s As String = "Local Network|FTP Server|Amazon S3|Google Drive"
+            Dim strBackupTypes As String = "Local Network|FTP Server|Amazon S3|Google Drive"
 
             With grdTaskDetails
                 .Rows.Count = 2
@@ -287,7 +287,7 @@ Public Class Configuration
                 .Cols.Count += 1
                 .Cols(Column).Caption = "Backup Type"
                 .Cols(Column).Name = "BackupType"
-                .Cols(Column).ComboList = s
+                .Cols(Column).ComboList = strBackupTypes
                 .Cols(Column).Width = 150
 
                 Column += 1

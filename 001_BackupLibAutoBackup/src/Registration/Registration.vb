@@ -702,7 +702,7 @@ Public NotInheritable Class OnlineRegistration
 
     End Sub
 
-#Region "Registration Errror Class"
+#Region "Registration Error Class"
 
     ''' <summary>
     ''' Class to hold error information after a registration operation
